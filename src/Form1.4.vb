@@ -298,7 +298,7 @@ Partial Public Class Form1
                 form3.Check3.Enabled = False
                 form3.ComboBox1.Items.Add("Original Content")
                 form3.ComboBox1.Items.Add("Original & Bonus Pack Content")
-                form3.ComboBox1.Items.Add("Custom (xmpcustom.ini)")
+                form3.ComboBox1.Items.Add("Custom (u2xmpcustom.ini)")
 
             Case 4
                 form3.Check3.Enabled = False

@@ -348,7 +348,7 @@ elabel:
     End Sub
 
     Public Sub get_ftp(ByRef tcount As Integer, ByRef mdata() As String, ByRef offset As Integer, ByRef compext As String, ByRef errflag As Integer, ByRef cacheans As Boolean)
-        AddHandler Inet1.StateChanged, AddressOf Inet1_StateChanged
+        AddHandler Inet1.StateChanged, AddressOf DInetEvents_StateChangedEventHandler
 
         On Error Resume Next
         Dim ftptrgt As Object

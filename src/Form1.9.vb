@@ -190,8 +190,8 @@ jump2:
             End If
         Next
 
-        ' When every entry is dropped, fdata and dirdata keep their blanked slots and nfiles is
-        ' left as it was.
+        ' When every entry is dropped, fdata and dirdata keep their blanked slots and nfiles
+        ' becomes 0.
         If nkept > 0 Then
             ' ReDim takes an upper bound, so 3 kept entries give arrays of 4 with the last slot
             ' empty; nfiles carries the real count.
@@ -199,6 +199,8 @@ jump2:
             Array.Copy(nfilesnew, fdata, nkept)
             Array.Copy(dirdatanew, dirdata, nkept)
             nfiles = nkept
+        Else
+            nfiles = 0
         End If
 
     End Sub
