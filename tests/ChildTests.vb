@@ -15,7 +15,7 @@ Public Class ChildTests
     Public Sub ExitSavesTheSettingsAndEndsTheProcess()
         Dim home As String = Folder()
         Assert.Equal(0, Child(home, "TORRATIA.Tests.exe", "/srv/compressed").Code)
-        Assert.Contains("|/srv/compressed", Child(home, "TORRATIA.Tests.exe", "").Output)
+        Assert.Contains("|/srv/compressed|/srv/compressed", Child(home, "TORRATIA.Tests.exe", "").Output)
     End Sub
 
     ''' <summary>

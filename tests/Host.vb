@@ -19,6 +19,13 @@ Public Module Host
         SyncLock ready
             If Window Is Nothing Then
                 Environment.SetEnvironmentVariable("COMSPEC", Stubs & "/cmd")
+                Dim wrappers As String = Folder()
+                For Each name In {"explorer", "notepad"}
+                    File.WriteAllText(wrappers & "/" & name, "#!/bin/sh" & vbLf & """" & Stubs & "/" & name & """ ""$@"" >>""" & wrappers & "/shown.txt""" & vbLf)
+                    Process.Start("chmod", "+x """ & wrappers & "/" & name & """").WaitForExit()
+                Next
+                Environment.SetEnvironmentVariable("PATH", wrappers & ":" & Environment.GetEnvironmentVariable("PATH"))
+                Shown = wrappers & "/shown.txt"
                 Dim ui As New Thread(Sub()
                                          Window = New Form1
                                          AddHandler Window.Load, Sub() ready.Set()
@@ -28,9 +35,26 @@ Public Module Host
                 ui.IsBackground = True
                 ui.Start()
                 ready.WaitOne()
+                Form1.apppath = Here.TrimEnd("/"c)
             End If
         End SyncLock
         Window.Invoke(action)
+    End Sub
+
+    ' What the stand-ins for Explorer and Notepad have shown, behind wrappers first on PATH.
+    Public Shown As String
+
+    Public Function Eventually(ByVal check As Func(Of Boolean)) As Boolean
+        For i As Integer = 1 To 100
+            If check() Then Return True
+            Thread.Sleep(100)
+        Next
+        Return False
+    End Function
+
+    ''' <summary>Raises a control's event, such as Click or Leave, as a user's action does.</summary>
+    Public Sub Raise(ByVal control As Control, ByVal name As String)
+        GetType(Control).GetMethod("On" & name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(control, {EventArgs.Empty})
     End Sub
 
     Public Function Status() As String
@@ -76,6 +100,11 @@ Public Module Host
     ''' <summary>An answer to a folder dialog: picks the parent of the folder it opened at.</summary>
     Public ReadOnly Up As Action(Of Form) = Sub(dialog)
                                                  Dim tree As TreeView = All(dialog).OfType(Of TreeView).First()
+                                                 For i = 1 To 50
+                                                     If tree.SelectedNode IsNot Nothing Then Exit For
+                                                     Application.DoEvents()
+                                                     Thread.Sleep(100)
+                                                 Next
                                                  tree.SelectedNode = tree.SelectedNode.Parent
                                                  Click("OK")(dialog)
                                              End Sub
