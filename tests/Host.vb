@@ -12,6 +12,7 @@ Imports System.Threading
 Public Module Host
     Public Window As Form1
     Private ReadOnly ready As New ManualResetEvent(False)
+    Private ui As SynchronizationContext
     Public ReadOnly Here As String = AppDomain.CurrentDomain.BaseDirectory
     Public ReadOnly Stubs As String = Path.GetFullPath(Path.Combine(Here, "../../../../stubs"))
 
@@ -26,19 +27,30 @@ Public Module Host
                 Next
                 Environment.SetEnvironmentVariable("PATH", wrappers & ":" & Environment.GetEnvironmentVariable("PATH"))
                 Shown = wrappers & "/shown.txt"
-                Dim ui As New Thread(Sub()
+                Dim thread As New Thread(Sub()
                                          Window = New Form1
-                                         AddHandler Window.Load, Sub() ready.Set()
+                                         AddHandler Window.Load, Sub()
+                                                                     ui = SynchronizationContext.Current
+                                                                     ready.Set()
+                                                                 End Sub
                                          Application.Run(Window)
                                      End Sub)
-                ui.SetApartmentState(ApartmentState.STA)
-                ui.IsBackground = True
-                ui.Start()
+                thread.SetApartmentState(ApartmentState.STA)
+                thread.IsBackground = True
+                thread.Start()
                 ready.WaitOne()
                 Form1.apppath = Here.TrimEnd("/"c)
             End If
         End SyncLock
-        Window.Invoke(action)
+        Dim failure As Exception = Nothing
+        ui.Send(Sub()
+                    Try
+                        action()
+                    Catch ex As Exception
+                        failure = ex
+                    End Try
+                End Sub, Nothing)
+        If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
     ' What the stand-ins for Explorer and Notepad have shown, behind wrappers first on PATH.
