@@ -144,8 +144,10 @@ Public Module Host
         For Each file In files
             Dim parts() As String = file.Split("|"c)
             Dim data(CInt(parts(1)) - 1) As Byte
+            Dim random As New Random(data.Length)
+            random.NextBytes(data)
             For i As Integer = 0 To data.Length - 1
-                data(i) = CByte((i * i) Mod 13)
+                data(i) = CByte(data(i) Mod 16)
             Next
             IO.File.WriteAllBytes(root & "/Maps/" & parts(0), data)
         Next
