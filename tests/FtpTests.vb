@@ -2,12 +2,17 @@ Imports System.IO
 
 ''' <summary>Query Redirect by FTP and FTP to Server, against pyftpdlib on 127.0.0.1.</summary>
 Public Class FtpTests
-    ''' <summary>A game with DM-A and DM-B; the FTP server's folder ut2004 holds DM-A's compressed file.</summary>
+    ''' <summary>
+    ''' A game with DM-A and DM-B, DM-B's compressed file in the compressed folder; the FTP
+    ''' server's folder ut2004 holds DM-A's.
+    ''' </summary>
     Private Function Setup(ByVal password As String) As (Root As String, Server As String)
         Dim root As String = Game(4, "DM-A.ut2|3000", "DM-B.ut2|3000")
         Dim server As String = Folder()
         Directory.CreateDirectory(server & "/ut2004")
         File.WriteAllText(server & "/ut2004/DM-A.ut2.uz2", "")
+        Directory.CreateDirectory(root & "/Compressed")
+        File.WriteAllText(root & "/Compressed/DM-B.ut2.uz2", "B")
         Dim port As Integer = Serve(True, server)
         Run(Sub()
                 Form1.ftpserv = "127.0.0.1"
@@ -35,8 +40,6 @@ Public Class FtpTests
     <Fact>
     Public Sub FtpToServerUploadsEveryCompressedFileAndOffersToDeleteThem()
         Dim setting = Setup("secret")
-        Directory.CreateDirectory(setting.Root & "/Compressed")
-        File.WriteAllText(setting.Root & "/Compressed/DM-B.ut2.uz2", "B")
         File.WriteAllText(setting.Root & "/Compressed/DM-C.ut2.uz2", "C")
         Answer(Click("Yes"))
         Run(Sub() Window.command5.PerformClick())
@@ -50,8 +53,6 @@ Public Class FtpTests
     <Fact>
     Public Sub FtpToServerWithAWrongPasswordReportsTheError()
         Dim setting = Setup("wrong")
-        Directory.CreateDirectory(setting.Root & "/Compressed")
-        File.WriteAllText(setting.Root & "/Compressed/DM-B.ut2.uz2", "B")
         Run(Sub() Window.command5.PerformClick())
         Assert.Contains("ERROR--(530)", Status())
         Assert.Contains("One or more uploads produced an error", Status())

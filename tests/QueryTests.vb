@@ -75,11 +75,7 @@ Public Class QueryTests
     Public Sub HttpListingIsCachedUntilClearCache()
         Dim root As String = Game(4, "DM-A.ut2|3000")
         Dim url As String = "http://127.0.0.1:" & Serve(False, Redirect("DM-A.ut2.uz2")) & "/"
-        Run(Sub()
-                Window.mnuHqt.PerformClick()
-                Window.Text2.Text = url
-                Form1.cachehtml = True
-            End Sub)
+        Run(Sub() Form1.cachehtml = True)
         Assert.Contains("File listing cached.", Query(Window.mnuHqt, url))
         Assert.True(File.Exists(root & "/System/~templist.txt"))
         Run(Sub() Window.command1.PerformClick())
