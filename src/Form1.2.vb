@@ -553,6 +553,8 @@ Partial Public Class Form1
             firstRun = GetSetting("TORRATIA2", "Config", "frun", "0")
         End If
         apppath = Application.StartupPath
+        ' The form is scaled to the system font before Load; lay it out again at its final size.
+        form1_resize(Me, e)
         utversion = modeSetting
         readreg()
         Versionstr = "2.12"

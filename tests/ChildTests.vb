@@ -6,7 +6,7 @@ Public Class ChildTests
     Public Sub StartOpensInTheDefaultModeWithTheFirstRunHintOnce()
         Dim home As String = Folder()
         Dim first = Child(home, "TORRATIA.Tests.exe", "")
-        Assert.StartsWith("Mode:  UT2K4|Query type:  HTTP|http://uz2.gameservers.net/ut2004/|", first.Output)
+        Assert.StartsWith("Mode:  UT2K4|Query type:  HTTP|http://uz2.gameservers.net/ut2004/|True|", first.Output)
         Assert.Contains("This appears to be your first time running TORRATIA", first.Output)
         Assert.DoesNotContain("first time", Child(home, "TORRATIA.Tests.exe", "").Output)
     End Sub
