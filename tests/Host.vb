@@ -179,7 +179,7 @@ Public Module Host
         Dim args As String = If(ftp, "-m pyftpdlib -i 127.0.0.1 -w -u user -P secret -d """ & folder & """ -p ", "-m http.server --bind 127.0.0.1 --directory """ & folder & """ ") & port
         Dim server As Process = Process.Start(New ProcessStartInfo("/usr/bin/python3", args) With {.UseShellExecute = False, .RedirectStandardError = True})
         server.BeginErrorReadLine()
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() server.Kill()
+        AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() server.Kill()
         For i As Integer = 1 To 100
             Try
                 Using client As New TcpClient("127.0.0.1", port)
