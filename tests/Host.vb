@@ -43,13 +43,18 @@ Public Module Host
             End If
         End SyncLock
         Dim failure As Exception = Nothing
-        ui.Send(Sub()
+        Dim done As New ManualResetEvent(False)
+        ui.Post(Sub()
                     Try
                         action()
                     Catch ex As Exception
                         failure = ex
+                    Finally
+                        done.Set()
                     End Try
                 End Sub, Nothing)
+        ' A job that hangs fails its test instead of holding up the run.
+        If Not done.WaitOne(TimeSpan.FromMinutes(1)) Then Throw New TimeoutException("The window did not answer.")
         If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
     End Sub
 
@@ -75,10 +80,14 @@ Public Module Host
         Return text
     End Function
 
-    ''' <summary>Answers the next dialogs the program opens, in order, each with its own answer.</summary>
-    Public Sub Answer(ByVal ParamArray answers() As Action(Of Form))
+    ''' <summary>
+    ''' Answers the next dialogs the program opens, in order, each with its own answer; the timer
+    ''' that does it stops once every answer is given.
+    ''' </summary>
+    Public Function Answer(ByVal ParamArray answers() As Action(Of Form)) As Windows.Forms.Timer
         Dim left As New Queue(Of Action(Of Form))(answers)
         Dim seen As New List(Of Form)
+        Dim started As Windows.Forms.Timer = Nothing
         Run(Sub()
                 Dim timer As New Windows.Forms.Timer With {.Interval = 300}
                 AddHandler timer.Tick, Sub()
@@ -92,8 +101,10 @@ Public Module Host
                                            Next
                                        End Sub
                 timer.Start()
+                started = timer
             End Sub)
-    End Sub
+        Return started
+    End Function
 
     ''' <summary>
     ''' An answer that types names into the dialog's file name box, when given, then clicks the
@@ -192,14 +203,19 @@ Public Module Host
         Throw New TimeoutException(args)
     End Function
 
-    ''' <summary>Runs TORRATIA.exe, or this test driver, under mono with HOME given.</summary>
-    Public Function Child(ByVal home As String, ByVal program As String, ByVal args As String) As (Code As Integer, Output As String)
+    ''' <summary>
+    ''' Runs TORRATIA.exe, or this test driver, under mono with HOME given, and LANG when given;
+    ''' a run that has not ended within a minute is killed.
+    ''' </summary>
+    Public Function Child(ByVal home As String, ByVal program As String, ByVal args As String, Optional ByVal lang As String = Nothing) As (Code As Integer, Output As String)
         Dim start As New ProcessStartInfo("mono", """" & Here & "/" & program & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         start.EnvironmentVariables("HOME") = home
+        If lang IsNot Nothing Then start.EnvironmentVariables("LANG") = lang
         Using running As Process = Process.Start(start)
-            Dim output As String = running.StandardOutput.ReadToEnd()
+            Dim output As Tasks.Task(Of String) = running.StandardOutput.ReadToEndAsync()
+            If Not running.WaitForExit(60000) Then running.Kill()
             running.WaitForExit()
-            Return (running.ExitCode, output)
+            Return (running.ExitCode, output.Result)
         End Using
     End Function
 
