@@ -64,6 +64,8 @@ Starthere:
                 Do While chk <> ">"
                     indx = indx + 1
                     chk = Mid(rslt, z + indx, 1)
+                    ' Past the end Mid gives "": a tag left open ends the parse.
+                    If chk = "" Then Exit For
                 Loop
                 ' The extension is checked just before the closing quote and '>'; offset shifts
                 ' this for other extension lengths.
@@ -81,9 +83,12 @@ Startover:
                         mdata(tcount) = Microsoft.VisualBasic.Right(mdata(tcount), Len(mdata(tcount)) - y)
                         GoTo Startover
                     End If
+                    stats = 0
 Startover2:
-                    If InStr(1, mdata(tcount), "%", CompareMethod.Text) Then
-                        stats = InStr(1, mdata(tcount), "%", CompareMethod.Text)
+                    ' Each search starts after the last decoded character, so a "%" that "%25" gave
+                    ' is not decoded again.
+                    If InStr(stats + 1, mdata(tcount), "%", CompareMethod.Text) Then
+                        stats = InStr(stats + 1, mdata(tcount), "%", CompareMethod.Text)
                         chk2 = Mid(mdata(tcount), stats, 3)
                         Select Case LCase(chk2)
                             Case "%20"
@@ -118,10 +123,9 @@ Startover2:
                         End Select
                         fname = mdata(tcount)
                         ' Keeps the text after the three-character escape: "a%20b" with stats 2
-                        ' gives "a" & " " & "b".
-                        mdata(tcount) = Microsoft.VisualBasic.Left(fname, stats - 1) & frstr & Microsoft.VisualBasic.Right(fname, Len(fname) - 2 - stats)
-                        ' An unknown escape is left as is and decoding stops, since restarting
-                        ' would find the same '%' again forever.
+                        ' gives "a" & " " & "b"; an escape cut short at the end keeps nothing after it.
+                        mdata(tcount) = Microsoft.VisualBasic.Left(fname, stats - 1) & frstr & Mid(fname, stats + 3)
+                        ' An unknown escape is left as is and decoding stops.
                         If mtxt = False Then GoTo Startover2
                         mtxt = False
                     End If

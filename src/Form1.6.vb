@@ -234,7 +234,8 @@ Partial Public Class Form1
         End If
         On Error GoTo 0
         Dim vva As Object = System.Text.Encoding.ASCII.GetString(data)
-        If vva = "" Then
+        ' A reply without the "\" separator, such as an empty reply or an error page, is no version.
+        If InStr(1, vva, "\", CompareMethod.Text) = 0 Then
             rtupd("Update site may be down....try again later", True, True)
             enable_items()
             Exit Sub

@@ -81,9 +81,10 @@ Partial Public Class Form1
                 Exit Sub
         End Select
 
+        ' -1 means no list lines, also when no list is named.
+        exceptout = -1
         If useexcep And exceptionList <> "" Then
 
-            exceptout = -1
             If System.IO.File.Exists(exceptionList) Then
                 ' File number 1 must stay free until FileClose; the jump below skips the read and
                 ' leaves exceptout at -1.
@@ -245,9 +246,9 @@ jump2:
             ' folder. An existing file of the same name there is overwritten.
             tmpfile = uccpath & "\" & imodfile
 
-            ' Exact string comparison, so the copy is made whenever the folder text differs from
-            ' uccpath.
-            If imoddir = uccpath Then
+            ' Compared without case and trailing backslash, as Windows names folders, so a package
+            ' in the ucc folder is never deleted as its own copy.
+            If StrComp(imoddir.TrimEnd("\"c), uccpath.TrimEnd("\"c), CompareMethod.Text) = 0 Then
                 filepresent = True
             Else
 
@@ -277,9 +278,10 @@ jump2:
             uccwait.StartInfo = uccstart
             uccwait.StartInfo.CreateNoWindow = True
             uccwait.Start()
-            uccwait.WaitForExit()
+            ' The output is read to its end before the wait, so ucc never blocks on a full pipe.
             outst = uccwait.StandardOutput()
             uccstring = outst.ReadToEnd()
+            uccwait.WaitForExit()
             rtupd(uccstring, False, True)
             uccwait.Close()
             ' Only the copy made above is deleted; a package that was already in the ucc folder
@@ -287,8 +289,8 @@ jump2:
             If filepresent = False Then
                 Kill(tmpfile)
             End If
-            enable_items()
         End If
+        enable_items()
     End Sub
 
     ''' <summary>
@@ -338,9 +340,10 @@ jump2:
             uccwait.StartInfo = uccstart
             uccwait.StartInfo.CreateNoWindow = True
             uccwait.Start()
-            uccwait.WaitForExit()
+            ' The output is read to its end before the wait, so ucc never blocks on a full pipe.
             outst = uccwait.StandardOutput()
             uccstring = outst.ReadToEnd()
+            uccwait.WaitForExit()
             rtupd(uccstring, False, True)
             uccwait.Close()
         End If

@@ -38,7 +38,9 @@ Public Class TripleDES
         encStream.Close()
 
         ' And return the encrypted data...
-        Return System.Text.Encoding.Default.GetString(result)
+        ' Code page 1252 turns each of the 256 byte values into a character and back unchanged,
+        ' which the system's default code page need not do.
+        Return System.Text.Encoding.GetEncoding(1252).GetString(result)
     End Function
 
     ' This function takes the string input "inputInstr" and assumes it is an
@@ -46,7 +48,7 @@ Public Class TripleDES
     ' original text.
     Public Function Decrypt(ByVal inputInstr As String, Optional ByRef beta As Boolean = False) As String
         ' First we must create a decryptor
-        Dim inputBuf() As Byte = System.Text.Encoding.Default.GetBytes(inputInstr)
+        Dim inputBuf() As Byte = System.Text.Encoding.GetEncoding(1252).GetBytes(inputInstr)
 
         Dim UE As New UTF8Encoding
         Dim provider As New TripleDESCryptoServiceProvider

@@ -136,7 +136,7 @@ popup:
         Dim path = Form1.apppath
         ' The combo text must match one of these labels exactly. The custom labels name a
         ' different file for each game version, so a label from one version matches nothing under
-        ' another. An unknown version exits without doing anything.
+        ' another. An unknown version, or a text that matches no label, exits without doing anything.
         Select Case version
             Case 1
                 extension = "uz"
@@ -197,7 +197,7 @@ popup:
             Case Else
                 Exit Sub
         End Select
-
+        If elistFile = "" Then Exit Sub
 
         If System.IO.File.Exists(elistFile) = False Then ' if the exception file doesn't exist then torratia must create it
             Dim ask = MsgBox("Exception list doesn't exist, would you like to create it?", _

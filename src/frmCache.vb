@@ -80,6 +80,8 @@ Partial Public Class frmCache
             isearch = isearch + 1
         End While
         ncount = isearch - 1
+        ' A last line that is an entry, with no blank line after it, is counted as well.
+        If pname <> "" Then ncount = isearch
         FileClose(1)
         If CheckBox1.Checked = True Then
             Kill(curcac)

@@ -9,6 +9,8 @@ Public Class ChildTests
         Assert.StartsWith("Mode:  UT2K4|Query type:  HTTP|http://uz2.gameservers.net/ut2004/|True|", first.Output)
         Assert.Contains("This appears to be your first time running TORRATIA", first.Output)
         Assert.DoesNotContain("first time", Child(home, "TORRATIA.Tests.exe", "").Output)
+        ' The stored password's round trip holds whatever the system's code page.
+        Assert.StartsWith("Mode:  UT2K4|", Child(Folder(), "TORRATIA.Tests.exe", "", "C.UTF-8").Output)
     End Sub
 
     <Fact>

@@ -30,10 +30,10 @@ Public Class QueryTests
 
     <Fact>
     Public Sub HttpQueryReportsTheFilesMissingOnTheRedirect()
-        Game(4, "DM-A.ut2|3000", "DM B.ut2|3000", "DM-C.ut2|3000")
-        Dim port As Integer = Serve(False, Redirect("DM-A.ut2.uz2", "DM B.ut2.uz2"))
+        Game(4, "DM-A.ut2|3000", "DM B.ut2|3000", "DM-C.ut2|3000", "DM-50%25.ut2|3000")
+        Dim port As Integer = Serve(False, Redirect("DM-A.ut2.uz2", "DM B.ut2.uz2", "DM-50%25.ut2.uz2"))
         Dim result As String = Query(Window.mnuHqt, "http://127.0.0.1:" & port & "/")
-        Assert.Contains("2 files found on redirect server", result)
+        Assert.Contains("3 files found on redirect server", result)
         Assert.Contains(Missing("DM-C.ut2"), result)
         Assert.Contains("1 file(s) missing on the redirect server.", result)
     End Sub
@@ -78,8 +78,10 @@ Public Class QueryTests
         Run(Sub() Form1.cachehtml = True)
         Assert.Contains("File listing cached.", Query(Window.mnuHqt, url))
         Assert.True(File.Exists(root & "/System/~templist.txt"))
+        File.AppendAllText(root & "/System/~templist.txt", "<a href=""DM-Cut.ut2.uz2""")
         Run(Sub() Window.command1.PerformClick())
         Assert.Contains("Using cached look up..", Status())
+        Assert.Contains("1 files found on redirect server", Status())
         Run(Sub() Window.mnuClear_Cache.PerformClick())
         Assert.Equal("Cache cleared." & vbCrLf, Status())
         Run(Sub() Window.mnuClear_Cache.PerformClick())
@@ -120,7 +122,7 @@ Public Class QueryTests
     End Sub
 
     <Fact>
-    Public Sub U2xmpCustomListChosenInSettingsIsUsed()
+    Public Sub U2xmpCustomListChosenInSettingsIsUsedAndALabelNamingNoListUsesNone()
         Game(3, "DM-A.ut2|3000", "DM-Listed.ut2|3000")
         Dim list As String = Form1.apppath & "/elists/U2XMP/u2xmpcustom.ini"
         File.WriteAllText(list, "dm-listed.ut2" & vbCrLf)
@@ -131,8 +133,11 @@ Public Class QueryTests
                 settings.Button1.PerformClick()
             End Sub)
         Dim result As String = Query(Window.mnuLqt, Redirect())
+        Run(Sub() Form1.elist_touse = "Custom (xmpcustom.ini)")
+        Dim unlisted As String = Query(Window.mnuLqt, Redirect())
         File.WriteAllText(list, "")
         Assert.Contains(Missing("DM-A.ut2"), result)
+        Assert.Contains("2 file(s) missing on the redirect server.", unlisted)
     End Sub
 
     <Fact>
@@ -196,5 +201,8 @@ Public Class QueryTests
             Run(Sub() Window.mnuUpdate.PerformClick())
             Assert.StartsWith(reply.Split("|"c)(1), Status())
         Next
+        File.WriteAllText(site & "/http:/updates.example/app/version2.txt", "<html>Moved</html>")
+        Run(Sub() Window.mnuUpdate.PerformClick())
+        Assert.StartsWith("Update site may be down", Status())
     End Sub
 End Class

@@ -54,10 +54,14 @@ Public Class ToolTests
     <Fact>
     Public Sub UmodListContentsAndInstall()
         Dim root As String = Game(4)
+        ' Enough files that ucc's listing overfills a pipe's buffer.
         Using package As ZipArchive = ZipFile.Open(root & "/Pack.ut4mod", ZipArchiveMode.Create)
             Using entry As New StreamWriter(package.CreateEntry("Maps/DM-Z.ut2").Open())
                 entry.Write("map")
             End Using
+            For i As Integer = 1 To 1500
+                package.CreateEntry("Textures/A-texture-package-with-a-name-long-enough-to-fill-the-pipe-" & i & ".utx")
+            Next
         End Using
         Answer(Click("Open", root & "/Pack.ut4mod"))
         Run(Sub() Window.mnuUList.PerformClick())
@@ -66,6 +70,19 @@ Public Class ToolTests
         Run(Sub() Window.mnuUinstall.PerformClick())
         Assert.Equal("map", File.ReadAllText(root & "/Maps/DM-Z.ut2"))
         Assert.False(File.Exists(root & "/System/Pack.ut4mod"))
+        ' A package in the ucc folder, named with a trailing backslash, is unpacked where it is.
+        File.Move(root & "/Pack.ut4mod", root & "/System/Pack.ut4mod")
+        File.Delete(root & "/Maps/DM-Z.ut2")
+        Run(Sub() Form1.uccpath = root & "/System\")
+        Answer(Click("Open", root & "/System/Pack.ut4mod"))
+        Run(Sub() Window.mnuUinstall.PerformClick())
+        Assert.True(File.Exists(root & "/System/Pack.ut4mod"))
+        Assert.True(File.Exists(root & "/Maps/DM-Z.ut2"))
+        Answer(Click("Cancel"))
+        Run(Sub()
+                Window.mnuUinstall.PerformClick()
+                Assert.True(Window.command1.Enabled And Window.mnuTORRATIA.Enabled)
+            End Sub)
     End Sub
 
     ''' <summary>An answer to a message box that keeps its text, then clicks OK.</summary>
@@ -90,7 +107,9 @@ Public Class ToolTests
         Run(Sub() converter.Button1.PerformClick())
         Assert.Equal("Cache.ini wasn't found in the location specified in settings", notes(0))
         Directory.CreateDirectory(root & "/Cache")
-        File.WriteAllText(root & "/Cache/cache.ini", "[Cache]" & vbCrLf & "AB12=DM-Cached.ut2" & vbCrLf & "CD34=Tex.utx" & vbCrLf & "EF56=Gone.umx" & vbCrLf & vbCrLf)
+        ' As the game writes it, a blank line after the entries; the second run's has none.
+        Dim entries As String = "[Cache]" & vbCrLf & "AB12=DM-Cached.ut2" & vbCrLf & "CD34=Tex.utx" & vbCrLf & "EF56=Gone.umx" & vbCrLf
+        File.WriteAllText(root & "/Cache/cache.ini", entries & vbCrLf)
         File.WriteAllText(root & "/Cache/AB12.uxx", "map")
         File.WriteAllText(root & "/Cache/CD34.uxx", "texture")
         Answer(Note(notes), Note(notes), Note(notes))
@@ -98,6 +117,7 @@ Public Class ToolTests
                 converter.CheckBox2.Checked = True
                 converter.Button1.PerformClick()
                 File.WriteAllText(root & "/Cache/AB12.uxx", "new map")
+                File.WriteAllText(root & "/Cache/cache.ini", entries)
                 converter.Button1.PerformClick()
                 Assert.Equal("map", File.ReadAllText(root & "/Converted/Maps/DM-Cached.ut2"))
                 converter.CheckBox2.Checked = False

@@ -126,6 +126,16 @@ Public Class WindowTests
         Assert.True(Eventually(Function() File.Exists(Shown) AndAlso File.ReadAllText(Shown).Contains("2k4.ini")))
         File.Delete(list)
         Run(Sub() dialog.Button4.PerformClick())
+        ' A saved label that the list does not offer names no file: "edit" does nothing.
+        Run(Sub() Form1.elist_touse = "Custom (xmpcustom.ini)")
+        dialog = Settings()
+        Dim asked As Timer = Answer(Click("Yes"))
+        Run(Sub()
+                dialog.Button7.PerformClick()
+                Assert.True(asked.Enabled)
+                asked.Stop()
+                dialog.Button4.PerformClick()
+            End Sub)
     End Sub
 
     <Fact>
