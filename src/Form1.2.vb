@@ -571,7 +571,7 @@ Partial Public Class Form1
             Case 4
                 mnuUT2k4_Click(noArgs, noArgs)
         End Select
-        If firstRun = 0 Then
+        If frmSplash.automated = False AndAlso firstRun = 0 Then
             SaveSetting("TORRATIA2", "Config", "frun", "1")
             rtupd("This appears to be your first time running TORRATIA, click settings on", False, True)
             rtupd("the menu to configure TORRATIA.", False, True)

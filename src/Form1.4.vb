@@ -280,6 +280,8 @@ Partial Public Class Form1
         form3.Check4.Checked = useexcep
         form3.check5.Checked = copyfile
         form3.check6.Checked = ignoredir
+        ' A Form3 still open keeps its labels, so they are cleared before they are added again.
+        form3.ComboBox1.Items.Clear()
         Select Case utversion
             Case 1
                 form3.Check3.Enabled = True

@@ -111,6 +111,7 @@ Partial Public Class Form1
         On Error Resume Next
         key = Registry.LocalMachine.OpenSubKey(hivekeystring, False)
         keyvalue = key.GetValue(hivevaluestring)
+        key.Close()
         Err.Clear()
         On Error GoTo 0
         If keyvalue = "" Then

@@ -88,7 +88,8 @@ Partial Public Class Form1
                 hc = hres.ContentLength.ToString
                 hres.Close()
                 On Error GoTo 0
-                If hc = "" Then
+                ' ContentLength is -1 when the server sends no length.
+                If hc = "-1" Then
                     ccs = 0
                     lcs = 0
                     Call rtupd(mdata(fnum) & " returned null (not on redirect?).", False, True)
@@ -371,6 +372,7 @@ elabel:
             Loop
             .Execute(, "CLOSE")
         End With
+        RemoveHandler Inet1.StateChanged, AddressOf DInetEvents_StateChangedEventHandler
 
         ' The listing is read from ~ftpdump in uccpath; if that file is missing, the run is
         ' reported as failed through errflag.

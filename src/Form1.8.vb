@@ -12,9 +12,9 @@ Partial Public Class Form1
 
     ''' <summary>
     ''' State 12 is the transfer control's response-completed state; only then is the whole reply
-    ''' read and written to ~ftpdump.
+    ''' read and written to ~ftpdump. get_ftp attaches it for its listing and then removes it.
     ''' </summary>
-    Sub DInetEvents_StateChangedEventHandler(ByVal sender As System.Object, ByVal e As AxInetCtlsObjects.DInetEvents_StateChangedEvent) Handles Inet1.StateChanged
+    Sub DInetEvents_StateChangedEventHandler(ByVal sender As System.Object, ByVal e As AxInetCtlsObjects.DInetEvents_StateChangedEvent)
         Select Case e.state
             Case 12
                 Dim chunk, data, retdata1

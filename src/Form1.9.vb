@@ -429,6 +429,6 @@ jump2:
 
 
     Private Sub rtstatus_DragDrop(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles rtstatus.DragDrop
-        MsgBox(e.Data.GetData(DataFormats.FileDrop).ToString)
+        MsgBox(Join(CType(e.Data.GetData(DataFormats.FileDrop), String()), vbCrLf))
     End Sub
 End Class

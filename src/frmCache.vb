@@ -122,7 +122,8 @@ Partial Public Class frmCache
                 If Strings.Right(snamecac(isearch), 4) = ".ukx" Then
                     rname = "\Animations"
                 End If
-                If Strings.Right(snamecac(isearch), 4) = ".umx" Then
+                ' Only UT1's run makes the Music folder.
+                If ut2pkg = True And Strings.Right(snamecac(isearch), 4) = ".umx" Then
                     rname = "\Music"
                 End If
             End If
