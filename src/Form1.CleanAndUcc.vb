@@ -1,5 +1,4 @@
 Imports System.IO
-Imports Microsoft.Win32
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form

@@ -1,10 +1,5 @@
-Imports Microsoft.Win32
 Imports System.IO
 Imports VB = Microsoft.VisualBasic
-Imports System.Net
-Imports System.Text
-Imports System.Net.IPAddress
-Imports System.Net.Sockets
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form

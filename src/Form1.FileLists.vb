@@ -1,14 +1,8 @@
-Imports System.Windows.Forms.SendKeys
 Imports System.IO
-Imports System.Data.OleDb
-Imports System.EnterpriseServices
 
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-
-    'Common data shared
-    'client variables
 
     ''' <summary>
     ''' State 12 is the transfer control's response-completed state; only then is the whole reply

@@ -1,18 +1,7 @@
-Imports System.Net
-Imports System.Web.Services
-Imports System.Web.Services.Protocols
-Imports System.ComponentModel
-Imports System.Web
-Imports System.Text
 Imports System.IO
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-
-#Region " Windows Form Designer generated code "
-
-
-#End Region
 
     Public Sub get_http(ByRef tcount As Integer, ByRef mdata() As String, ByRef offset As Integer, ByRef compext As String, ByRef errflag As Integer, ByRef cacheans As Boolean)
         Dim stats As Object, z As Object, indx As Object, chk As Object, chk2 As Object, frstr As Object, mtxt As Object

@@ -1,7 +1,5 @@
 #Region " Imports "
-Imports System.ComponentModel
 Imports System.IO
-Imports System.Runtime.InteropServices
 #End Region
 
 Partial Public Class Form1

@@ -2,9 +2,6 @@ Imports System.IO
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
-#Region " Windows Form Designer generated code "
-
-#End Region
     ''' <summary>
     ''' Runs the whole check: lists local files, fetches the redirect server list, reports names
     ''' missing there and, if Check1 is ticked, compresses and moves them to comppath.
@@ -318,8 +315,6 @@ Partial Public Class Form1
         form3.Focus()
 
     End Sub
-#Region " Controls "
-#End Region
 
 
 End Class

@@ -1,17 +1,9 @@
 Imports Microsoft.Win32
-Imports System
 Imports System.IO
-Imports System.Web
-Imports Microsoft.VisualBasic
-Imports System.Data
-Imports System.Data.SqlClient
 
 
 Partial Public Class Form1
    Inherits System.Windows.Forms.Form
-#Region " Windows Form Designer generated code "
-
-#End Region
 
     ''' <summary>
     ''' Loads the settings for utversion (1 to 4). Each Case first sets built-in defaults, and any
