@@ -208,7 +208,7 @@ jump2:
     ''' <summary>
     ''' Unpacks a mod package with ucc.exe; only utversion 2 and 4 are handled.
     ''' </summary>
-    Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUinstall.Click
+    Private Sub mnuUinstall_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUinstall.Click
 
         Dim imod As Object
         Dim uccstring As String
@@ -296,7 +296,7 @@ jump2:
     ''' Lists the contents of a mod package. No copy is made, since ucc is given the package's own
     ''' path.
     ''' </summary>
-    Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUList.Click
+    Private Sub mnuUList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuUList.Click
 
         Dim imod As Object
         Dim uccstring As String
@@ -354,7 +354,7 @@ jump2:
     ''' Runs "mastermd5 -f" once per selected file. Each result goes to the status box and the
     ''' console.
     ''' </summary>
-    Private Sub MenuItem17_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
+    Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
         Dim lmd5 As String
         Dim opendia As New OpenFileDialog
         rtupd("", True, False)
@@ -389,7 +389,7 @@ jump2:
     ''' <summary>
     ''' Same as the handler above, but passes "-q" to mastermd5.
     ''' </summary>
-    Private Sub MenuItem18_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
+    Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
 
         Dim opendia As New OpenFileDialog
         Dim tlfile As String

@@ -8,7 +8,7 @@ Partial Public Class Form1
     ''' State 12 is the transfer control's response-completed state; only then is the whole reply
     ''' read and written to ~ftpdump. get_ftp attaches it for its listing and then removes it.
     ''' </summary>
-    Sub DInetEvents_StateChangedEventHandler(ByVal sender As System.Object, ByVal e As AxInetCtlsObjects.DInetEvents_StateChangedEvent)
+    Sub Inet1_StateChanged(ByVal sender As System.Object, ByVal e As AxInetCtlsObjects.DInetEvents_StateChangedEvent)
         Select Case e.state
             Case 12
                 Dim chunk, data, retdata1
@@ -92,7 +92,7 @@ Partial Public Class Form1
         Button1.Visible = True
     End Sub
 
-    Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim location
         If Text2.Text = "" Then
             location = BrowseDirectorysOnly.BrowseForFolder(Me, "Select A Directory", "")
@@ -253,7 +253,7 @@ Partial Public Class Form1
 
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
         MsgBox("Select multiple files by holding down ctrl.")
-        mnuCompress_Click("", Nothing)
+        MnuCompress_Click("", Nothing)
     End Sub
 
     Private Sub MenuItem9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem9.Click
@@ -301,7 +301,7 @@ Partial Public Class Form1
         End Select
         'Get the file listing from the redirect
         rtupd("Getting file list from redirect server, please wait...", True, True)
-        ' From here on every exit must call Enable_Items, or the menus stay disabled.
+        ' From here on every exit must call enable_items, or the menus stay disabled.
         disable_items()
         Select Case qtype
             Case 1
@@ -312,18 +312,18 @@ Partial Public Class Form1
                 get_local(tcount, redirectlist, fromclient, tdata, cache_answer, "False")
             Case Else
                 'This error should never appear
-                Enable_Items()
+                enable_items()
                 Exit Sub
         End Select
         ' A positive cache_answer ends the run without a report.
         If cache_answer > 0 Then
-            Enable_Items()
+            enable_items()
             Exit Sub
         End If
         ' -1 means the redirect listing came back empty.
         If tcount = -1 Then
             rtupd("No files found on redirect", False, True)
-            Enable_Items()
+            enable_items()
             Exit Sub
         End If
 
@@ -335,7 +335,7 @@ Partial Public Class Form1
         Else : filelist(client_files, cfile_dir, cfile_count, error_flag)
         End If
         If error_flag = "True" Then
-            Enable_Items()
+            enable_items()
             Exit Sub
         End If
 
@@ -376,6 +376,6 @@ Partial Public Class Form1
         If listlen > 0 Then _
             rtupd("You can remove these files from your redirect if they aren't being used.", False, True)
 
-        Enable_Items()
+        enable_items()
     End Sub
 End Class

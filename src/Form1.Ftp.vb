@@ -123,7 +123,7 @@ Partial Public Class Form1
     Private Sub MnuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuExit.Click
         ' End stops the program without the normal closing events, so the closing code is run by
         ' hand first.
-        Call Form1_Closing(Me, Nothing)
+        Call Form1_Closed(Me, Nothing)
         End
     End Sub
 
@@ -349,7 +349,7 @@ elabel:
     End Sub
 
     Public Sub get_ftp(ByRef tcount As Integer, ByRef mdata() As String, ByRef offset As Integer, ByRef compext As String, ByRef errflag As Integer, ByRef cacheans As Boolean)
-        AddHandler Inet1.StateChanged, AddressOf DInetEvents_StateChangedEventHandler
+        AddHandler Inet1.StateChanged, AddressOf Inet1_StateChanged
 
         On Error Resume Next
         Dim ftptrgt As Object
@@ -372,7 +372,7 @@ elabel:
             Loop
             .Execute(, "CLOSE")
         End With
-        RemoveHandler Inet1.StateChanged, AddressOf DInetEvents_StateChangedEventHandler
+        RemoveHandler Inet1.StateChanged, AddressOf Inet1_StateChanged
 
         ' The listing is read from ~ftpdump in uccpath; if that file is missing, the run is
         ' reported as failed through errflag.

@@ -498,7 +498,7 @@ Partial Public Class Form1
 
 #End Region
 
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
+    Private Sub Form1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Closed
         SaveSetting("TORRATIA2", "Config", "Top", Me.Top)
         SaveSetting("TORRATIA2", "Config", "Left", Me.Left)
         SaveSetting("TORRATIA2", "Config", "Width", Me.Width)
@@ -580,13 +580,13 @@ Partial Public Class Form1
         If frmSplash.automated = True Then
             Me.WindowState = FormWindowState.Minimized
             Check1.Checked = True
-            Call Button1_Click("", queryArgs)
+            Call command1_Click("", queryArgs)
             If frmSplash.autoftp = True Then
                 Call command5_Click(Me, ftpArgs)
             End If
             ' This runs the save-and-cleanup steps of the Closed handler directly; the form itself
             ' is not closed by this call.
-            Call Form1_Closing(Me, noArgs)
+            Call Form1_Closed(Me, noArgs)
         End If
     End Sub
 

@@ -6,7 +6,7 @@ Partial Public Class Form1
     ''' Runs the whole check: lists local files, fetches the redirect server list, reports names
     ''' missing there and, if Check1 is ticked, compresses and moves them to comppath.
     ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles command1.Click
+    Private Sub command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles command1.Click
 
         Dim RFile() As String, localfile As Object, lc As Integer, rcount As String, count2 As Integer, i, i2 As Object, RFileL(), FtoS() As String
         Dim filesto() As String, FtoSL, files_ok, files_bad, exclude, found, cnt As Object, ie As String, geterr As Object, lc2 As Integer, vext As String, cac As Boolean
@@ -282,7 +282,7 @@ Partial Public Class Form1
         Select Case utversion
             Case 1
                 form3.Check3.Enabled = True
-                ' These labels must equal the strings Button1_Click compares elist_touse against.
+                ' These labels must equal the strings command1_Click compares elist_touse against.
                 form3.ComboBox1.Items.Add("Original Content")
                 form3.ComboBox1.Items.Add("Original & Bonus Pack Content")
                 form3.ComboBox1.Items.Add("Custom (ut1custom.ini)")
