@@ -9,16 +9,14 @@ Partial Public Class Form1
     ''' counters are strings, so they are converted with CDbl.
     ''' </summary>
     Sub clean(ByRef fdata() As String, ByRef remvd As String, ByRef nfiles As String, ByRef dirdata() As String)
-        Dim ignore, x, y, z, rcv, cfolderlen As Object
-        Dim exceptionList, exceptlines, exceptout, elen2, efile As Object
+        Dim ignore, x, y, z, rcv As Object
+        Dim exceptionList, exceptlines, exceptout As Object
         Dim exceptstring As String
         Dim nfilesnew, dirdatanew, nkept As Object
         ' utversion is a string; Case 1 to 4 compare it as a number. Any other value leaves the
         ' arrays untouched.
         Select Case utversion
             Case 1
-                efile = "uz"
-                elen2 = 1
                 ' exceptionList stays unset when elist_touse matches none of these labels, and the
                 ' test below then skips the list.
                 If elist_touse = "Original Content" Then
@@ -34,7 +32,6 @@ Partial Public Class Form1
                     exceptionList = apppath + "\elists\ut99\ut1custom2.ini"
                 End If
             Case 2
-                efile = "uz2"
                 If elist_touse = "Original Content" Then
                     exceptionList = apppath + "\elists\UT2003\2k3.ini"
                 End If
@@ -48,7 +45,6 @@ Partial Public Class Form1
                     exceptionList = apppath + "\elists\UT2003\2k3custom2.ini"
                 End If
             Case 3
-                efile = "uz2"
                 If elist_touse = "Original Content" Then
                     exceptionList = apppath + "\elists\U2XMP\u2xmp.ini"
                 End If
@@ -62,7 +58,6 @@ Partial Public Class Form1
                     exceptionList = apppath + "\elists\U2XMP\u2xmpcustom2.ini"
                 End If
             Case 4
-                efile = "uz2"
                 If elist_touse = "Original Content" Then
                     exceptionList = apppath + "\elists\UT2004\2k4.ini"
                 End If
@@ -215,20 +210,16 @@ jump2:
         Dim uccwait As System.Diagnostics.Process
         Dim uccstart As System.Diagnostics.ProcessStartInfo
         Dim outst As System.IO.StreamReader
-        Dim uccout, efile, dext, utstxt As Object
+        Dim dext As Object
         Dim qt As String = """"
         Dim opendia As New OpenFileDialog
         disable_items()
 
         Select Case utversion
             Case 2
-                efile = "uz2"
                 dext = "*.ut2mod"
-                utstxt = "ucc.log"
             Case 4
-                efile = "uz2"
                 dext = "*.ut4mod"
-                utstxt = "ucc.log"
             Case Else
                 enable_items()
                 Exit Sub
@@ -303,19 +294,15 @@ jump2:
         Dim uccwait As System.Diagnostics.Process
         Dim uccstart As System.Diagnostics.ProcessStartInfo
         Dim outst As System.IO.StreamReader
-        Dim uccout, efile, dext, utstxt As Object
+        Dim dext As Object
         Dim qt As String = """"
         Dim opendia As New OpenFileDialog
 
         Select Case utversion
             Case 2
-                efile = "uz2"
                 dext = "*.ut2mod"
-                utstxt = "ucc.log"
             Case 4
-                efile = "uz2"
                 dext = "*.ut4mod"
-                utstxt = "ucc.log"
             Case Else
                 Exit Sub
         End Select
@@ -355,7 +342,6 @@ jump2:
     ''' console.
     ''' </summary>
     Private Sub MenuItem17_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem17.Click
-        Dim lmd5 As String
         Dim opendia As New OpenFileDialog
         rtupd("", True, False)
         ' "*.u*" matches any extension starting with u, such as .u, .unr or .uz2.
@@ -364,7 +350,7 @@ jump2:
         If opendia.ShowDialog() = DialogResult.OK Then
 
             For Each lmfile As String In opendia.FileNames
-                Dim umd5, umd52 As System.Diagnostics.Process
+                Dim umd5 As System.Diagnostics.Process
                 Dim umd5i As System.Diagnostics.ProcessStartInfo
                 Dim outst As System.IO.StreamReader
                 Dim uccout As String

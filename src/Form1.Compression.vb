@@ -10,7 +10,6 @@ Partial Public Class Form1
         Dim compfile As Object
         Dim destfile As Object
         Dim ufile As Object
-        Dim shells As Object
         ' Only 1 to 4 proceed; 1 uses .uz and 2 to 4 use .uz2. Any other value returns without
         ' doing anything.
         Select Case utversion
@@ -59,7 +58,7 @@ Partial Public Class Form1
                 ChDir(uccpath)
                 ' Shell waits for ucc to exit (Wait=True), so the output file can be checked on
                 ' the next line. The quotes keep a path with spaces as one argument.
-                shells = Shell(MyPath & s & compfile & s, AppWinStyle.Hide, True)
+                Shell(MyPath & s & compfile & s, AppWinStyle.Hide, True)
                 If System.IO.File.Exists(ufile) Then
                     rtupd("OK" & " | ", False, False)
                     ' iEncountered starts as Nothing, and Nothing + 1 gives 1 under late binding.
@@ -113,40 +112,30 @@ Partial Public Class Form1
     Private Sub mnuDecompress_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDecompress.Click
         Dim MyPath As Object
         Dim tuz As Object
-        Dim shells As Object
-        Dim decomppath2 As Object
         Dim x As Object
         Dim n As Object
-        Dim de As Object
         Dim destfile As Object
         Dim dufile As Object
         Dim lenz As Object
         Dim ds As String
         Dim fext As String
-        Dim SF As Object
         Select Case utversion
             Case 1
                 tuz = "uz"
                 fext = "UT1 Compressed files|*.uz"
-                SF = 2
             Case 2
                 tuz = "uz2"
                 fext = "UT2K3 Compressed files|*.uz2"
-                SF = 3
             Case 3
                 tuz = "uz2"
                 fext = "U2XMP Compressed files|*.uz2"
-                SF = 3
             Case 4
                 tuz = "uz2"
                 fext = "UT2K4 Compressed files|*.uz2"
-                SF = 3
             Case Else
                 Exit Sub
         End Select
         ds = Chr(34)
-        decomppath2 = uccpath & "\" & "~decompress.bat"
-        de = comppath
         Dim dlg As New OpenFileDialog()
         dlg.Filter = fext
         dlg.Multiselect = True
@@ -181,7 +170,7 @@ Partial Public Class Form1
             rtupd(destfile, False, True)
             rtupd("Decompressing....", False, False)
             ChDir(uccpath)
-            shells = Shell(MyPath & ds & destfile & ds, AppWinStyle.Hide, True)
+            Shell(MyPath & ds & destfile & ds, AppWinStyle.Hide, True)
             If File.Exists(lenz) Then
                 rtupd("OK" & " | ", False, False)
                 iEncountered = (iEncountered + 1)

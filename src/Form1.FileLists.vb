@@ -218,7 +218,7 @@ Partial Public Class Form1
         ' Close the file.
         FileClose(4)
         ' Wait is True, so the listing is complete before it is read.
-        data = Shell(Environ("COMSPEC") & " /c " & q & batfile & q, AppWinStyle.Hide, True)
+        Shell(Environ("COMSPEC") & " /c " & q & batfile & q, AppWinStyle.Hide, True)
         'Open file for reading
         If Not File.Exists(outfile) Then
             rtupd("Error opening file listing!", True, True)
@@ -243,7 +243,7 @@ Partial Public Class Form1
 
         ' The redirect creates outfile even when nothing matches, so an empty result shows up here
         ' as nfiles = 0 rather than as a missing file.
-        If Val(nfiles) = 0 Then
+        If nfiles = 0 Then
             rtupd("No unreal related files found locally!", True, True)
             errorflag = "True"
             Exit Sub
@@ -328,7 +328,7 @@ Partial Public Class Form1
         End If
 
         ' tcount is an index, so the count is tcount + 1.
-        rtupd(CStr(tcount + 1) & " Files found on redirect server", False, True)
+        rtupd(tcount + 1 & " Files found on redirect server", False, True)
 
         If CheckBox1.Checked = True Then
             filelist_recursive(client_files, cfile_dir, cfile_count, error_flag)

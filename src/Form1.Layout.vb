@@ -513,17 +513,13 @@ Partial Public Class Form1
 
     Private Sub form1_resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         Dim w As Object
-        Dim h As Object
         Dim statusTop As Object
-        Dim statusY As Object
         w = Me.Width
-        h = Me.Height
         statusTop = StatusBar1.Top
-        statusY = StatusBar1.Location.Y
         ' At the minimum width of 374 the status box is 350 wide and the right-hand buttons sit at
         ' 272.
         rtstatus.Width = w - 24
-        rtstatus.Height = statusY - 130
+        rtstatus.Height = statusTop - 130
         ' At width 374 both path boxes become Int(246.84) = 246.
         Text1.Width = Int(0.66 * w)
         Text2.Width = Int(0.66 * w)
@@ -538,8 +534,6 @@ Partial Public Class Form1
     End Sub
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim queryArgs As Object
-        Dim ftpArgs As Object
         Dim modeSetting As Object
         Dim firstRun As Object
         ' In automated mode the game mode comes from frmSplash, and the first-run flag is not read
@@ -557,17 +551,16 @@ Partial Public Class Form1
         readreg()
         Versionstr = "2.12"
         StatusBar1.Panels.Item(2).Text = "TORRATIA " + Versionstr + " - www.redirectchecker.example"
-        Dim noArgs As Object
         ' Only stored modes 1 to 4 select a game mode; the default "4" selects UT2K4.
         Select Case utversion
             Case 1
-                mnuUT1m_Click(noArgs, noArgs)
+                mnuUT1m_Click(Nothing, Nothing)
             Case 2
-                mnuUT2k3m_Click(noArgs, noArgs)
+                mnuUT2k3m_Click(Nothing, Nothing)
             Case 3
-                mnuU2XMPm_Click(noArgs, noArgs)
+                mnuU2XMPm_Click(Nothing, Nothing)
             Case 4
-                mnuUT2k4_Click(noArgs, noArgs)
+                mnuUT2k4_Click(Nothing, Nothing)
         End Select
         If frmSplash.automated = False AndAlso firstRun = 0 Then
             SaveSetting("TORRATIA2", "Config", "frun", "1")
@@ -580,13 +573,13 @@ Partial Public Class Form1
         If frmSplash.automated = True Then
             Me.WindowState = FormWindowState.Minimized
             Check1.Checked = True
-            Call command1_Click("", queryArgs)
+            Call command1_Click("", Nothing)
             If frmSplash.autoftp = True Then
-                Call command5_Click(Me, ftpArgs)
+                Call command5_Click(Me, Nothing)
             End If
             ' This runs the save-and-cleanup steps of the Closed handler directly; the form itself
             ' is not closed by this call.
-            Call Form1_Closed(Me, noArgs)
+            Call Form1_Closed(Me, Nothing)
         End If
     End Sub
 

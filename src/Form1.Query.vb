@@ -8,13 +8,12 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles command1.Click
 
-        Dim RFile() As String, localfile As Object, lc As Integer, rcount As String, count2 As Integer, i, i2 As Object, RFileL(), FtoS() As String
-        Dim filesto() As String, FtoSL, files_ok, files_bad, exclude, found, cnt As Object, ie As String, geterr As Object, lc2 As Integer, vext As String, cac As Boolean
+        Dim RFile() As String, lc As Integer, rcount As String, count2 As Integer, i, i2 As Object, RFileL(), FtoS() As String
+        Dim filesto() As String, files_ok, files_bad, exclude, found, cnt As Object, ie As String, geterr As Object, lc2 As Integer, vext As String, cac As Boolean
         Dim quo As String = """"
         rtstatus.Text = ""
 
         'Define commonly used variables
-        localfile = Dir$(uccpath & "\~templist.txt")
         If cachehtml = True Then : cac = True : Else : cac = False : End If
         exclude = ""
 
@@ -52,11 +51,6 @@ Partial Public Class Form1
 
         If Directory.Exists(fileloc) = False Or fileloc = "" Then rtupd("The path specified to search isn't valid.", True, True) : enable_items() : Exit Sub
         If System.IO.File.Exists(uccpath & "\ucc.exe") = False Then rtupd("Your path to ucc.exe isn't valid", True, True) : enable_items() : Exit Sub
-
-        Dim srchfile As Object
-
-
-        srchfile = uccpath & "\~TORRATIA" & Month(Now) & DatePart(DateInterval.Day, Now) & DatePart(DateInterval.Year, Now) & DatePart(DateInterval.Hour, Now) & DatePart(DateInterval.Minute, Now) & DatePart(DateInterval.Second, Now) & ".bat"
 
         '/////////////////////////////////////////////////////////
         ' Local recursive file search
@@ -106,7 +100,7 @@ Partial Public Class Form1
                 For i2 = 0 To count2
 
                     If RFileL(i) = filesto(i2) Then
-                        FtoSL += 1 : found = True : Exit For
+                        found = True : Exit For
                     End If
 
                 Next
@@ -142,7 +136,7 @@ Partial Public Class Form1
 
             rtupd("======================================================", False, True)
             rtupd("Compressing and moving " & files_bad & " files...", False, True)
-            Dim uccr, CMDLINE As Object
+            Dim CMDLINE As Object
             cnt = 0
             For i = 1 To files_bad
                 Dim compfile As Object
@@ -163,7 +157,7 @@ Partial Public Class Form1
                 ChDir(uccpath)
 
                 ' Waits for ucc to exit, so the File.Exists check below sees the finished output.
-                uccr = Shell(CMDLINE & quo & filez & quo, AppWinStyle.Hide, True)
+                Shell(CMDLINE & quo & filez & quo, AppWinStyle.Hide, True)
 
                 If File.Exists(compfile) = True Then
                     rtupd("OK | ", False, False)

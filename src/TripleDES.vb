@@ -17,7 +17,6 @@ Public Class TripleDES
     ' returns the encrypted version as a string.
     Public Function Encrypt(ByVal plainText As String) As String
         ' First we must create an encryptor
-        Dim UE As New UTF8Encoding
         Dim inputBuf() As Byte = System.Text.Encoding.Default.GetBytes(plainText)
 
         Dim provider As New TripleDESCryptoServiceProvider
@@ -50,7 +49,6 @@ Public Class TripleDES
         ' First we must create a decryptor
         Dim inputBuf() As Byte = System.Text.Encoding.GetEncoding(1252).GetBytes(inputInstr)
 
-        Dim UE As New UTF8Encoding
         Dim provider As New TripleDESCryptoServiceProvider
         Dim ct As ICryptoTransform = provider.CreateDecryptor(key, iv)
         Dim ms As New MemoryStream()
@@ -69,7 +67,6 @@ Public Class TripleDES
         encStream.Close()
 
         ' And return the original plain-text data...
-        Dim UTF As New UTF8Encoding()
         Return System.Text.Encoding.Default.GetString(result)
     End Function
 

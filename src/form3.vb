@@ -215,6 +215,6 @@ popup:
 
         ' The path is quoted so spaces and "&" in it stay part of one argument. Shell does not
         ' wait for Notepad to close.
-        Dim processId = Shell("notepad """ & elistFile & """", AppWinStyle.NormalFocus)
+        Shell("notepad """ & elistFile & """", AppWinStyle.NormalFocus)
     End Sub
 End Class

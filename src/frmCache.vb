@@ -68,7 +68,7 @@ Partial Public Class frmCache
                 End If
             End If
         End If
-        Dim isearch, pname, tcacf, ncacf1, ncacf2, ncacf3, ncount, t1, rname
+        Dim isearch, pname, tcacf, ncacf1, ncacf2, ncacf3, ncount, rname
         Dim snamecac() As String
         ' The whole of cache.ini is read into memory and closed first, so it can be deleted below
         ' before any file is copied.
@@ -97,7 +97,6 @@ Partial Public Class frmCache
             ' is 4, the source is cfolder\ABC plus uext, and the target name is Foo.utx.
             pname = InStr(snamecac(isearch), "=", CompareMethod.Text)
             ncacf1 = Form1.cfolder & "\" & Strings.Left(snamecac(isearch), (pname - 1)) & uext
-            t1 = Strings.Right(snamecac(isearch), (Len(snamecac(isearch)) - pname))
             ' The type is taken from the end of the whole line, which is the real name. A later
             ' match replaces an earlier one, and no match leaves the file in the root folder.
             If CheckBox2.Checked = True Then
