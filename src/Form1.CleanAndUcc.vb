@@ -9,10 +9,10 @@ Partial Public Class Form1
     ''' counters are strings, so they are converted with CDbl.
     ''' </summary>
     Sub clean(ByRef fdata() As String, ByRef remvd As String, ByRef nfiles As String, ByRef dirdata() As String)
-        Dim ignore, x, y, z, rcv As Object
+        Dim index, x, y, z, drop As Object
         Dim exceptionList, exceptlines, exceptout As Object
         Dim exceptstring As String
-        Dim nfilesnew, dirdatanew, nkept As Object
+        Dim fdatanew, dirdatanew, nkept As Object
         ' utversion is a string; Case 1 to 4 compare it as a number. Any other value leaves the
         ' arrays untouched.
         Select Case utversion
@@ -71,7 +71,7 @@ Partial Public Class Form1
                     exceptionList = apppath + "\elists\UT2004\2k4custom2.ini"
                 End If
             Case Else
-                rcv = True
+                drop = True
                 Exit Sub
         End Select
 
@@ -112,75 +112,75 @@ jump2:
         lcfolder = LCase(cfolder)
         ldecomp = LCase(decomppath)
 
-        ' rcv is the drop flag for the current entry. It is cleared only after a drop, so each
+        ' drop is the drop flag for the current entry. It is cleared only after a drop, so each
         ' entry starts with it False.
-        For ignore = 0 To CDbl(nfiles) - 1
+        For index = 0 To CDbl(nfiles) - 1
             ' Only the stored name is uppercased; every test below uses the lowercased copy x, so
             ' the result does not depend on cscomp.
-            If cscomp = False Then fdata(ignore) = UCase(fdata(ignore))
+            If cscomp = False Then fdata(index) = UCase(fdata(index))
             ' Only for utversion 1: files of 4096 bytes or less are dropped. FileLen reads the
             ' file on disk, so dirdata must hold the real folder.
-            If CDbl(utversion) = 1 AndAlso TOsmall AndAlso FileLen(dirdata(ignore) + "\" + fdata(ignore)) < 4097 Then rcv = True
-            x = LCase(fdata(ignore))
-            y = LCase(dirdata(ignore))
+            If CDbl(utversion) = 1 AndAlso TOsmall AndAlso FileLen(dirdata(index) + "\" + fdata(index)) < 4097 Then drop = True
+            x = LCase(fdata(index))
+            y = LCase(dirdata(index))
 
-            If Microsoft.VisualBasic.Right(x, 4) = ".url" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 4) = ".upl" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 4) = ".uxx" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 4) = ".upp" Then rcv = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".url" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".upl" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".uxx" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".upp" Then drop = True
             ' ".uc" and ".uz" need their own 3-character checks; "map.uz2" ends in "uz2" and is
             ' caught by the 4-character test instead.
-            If Microsoft.VisualBasic.Right(x, 3) = ".uc" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 4) = ".uz2" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 4) = ".uvx" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 3) = ".uz" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 7) = ".ut2mod" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 5) = ".uhtm" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 6) = ".uproj" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 6) = ".utmod" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 5) = ".umod" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 4) = ".ucl" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 7) = ".ut4mod" Then rcv = True
-            If Microsoft.VisualBasic.Right(x, 4) = ".zzz" Then rcv = True
+            If Microsoft.VisualBasic.Right(x, 3) = ".uc" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".uz2" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".uvx" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 3) = ".uz" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 7) = ".ut2mod" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 5) = ".uhtm" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 6) = ".uproj" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 6) = ".utmod" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 5) = ".umod" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".ucl" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 7) = ".ut4mod" Then drop = True
+            If Microsoft.VisualBasic.Right(x, 4) = ".zzz" Then drop = True
 
             ' Counts the whole name, extension included. For example "auto1.unr" (9 characters) is
             ' dropped and "autoplay.unr" (12) is kept.
             If Microsoft.VisualBasic.Left(x, 4) = "auto" And Len(x) < 10 Then
-                rcv = True
+                drop = True
             End If
 
             If ignoredir = True Then
                 ' This is a prefix test, so a cfolder of "c:\out" also drops files under
                 ' "c:\out2".
                 If Microsoft.VisualBasic.Left(y, clen) = lcfolder Then
-                    rcv = True
+                    drop = True
                 End If
                 If Microsoft.VisualBasic.Left(y, dlen) = ldecomp Then
-                    rcv = True
+                    drop = True
                 End If
             End If
 
             ' The exception list is searched only for entries no earlier rule has dropped.
-            If useexcep And (exceptout + 1 > 0) And rcv = False Then
+            If useexcep And (exceptout + 1 > 0) And drop = False Then
                 For z = 0 To exceptout
                     If x = exceptlines(z) Then
-                        rcv = True
+                        drop = True
                         Exit For
                     End If
                 Next
             End If
 
-            If rcv = True Then
-                rcv = False
+            If drop = True Then
+                drop = False
                 ' Blanking the slots keeps indexes aligned for the rest of the loop; kept entries
                 ' go to the new arrays instead.
-                fdata(ignore) = ""
-                dirdata(ignore) = ""
+                fdata(index) = ""
+                dirdata(index) = ""
                 remvd = CDbl(remvd) + 1
             Else
-                ReDim Preserve nfilesnew(nkept), dirdatanew(nkept)
-                nfilesnew(nkept) = fdata(ignore)
-                dirdatanew(nkept) = dirdata(ignore)
+                ReDim Preserve fdatanew(nkept), dirdatanew(nkept)
+                fdatanew(nkept) = fdata(index)
+                dirdatanew(nkept) = dirdata(index)
                 nkept += 1
             End If
         Next
@@ -191,7 +191,7 @@ jump2:
             ' ReDim takes an upper bound, so 3 kept entries give arrays of 4 with the last slot
             ' empty; nfiles carries the real count.
             ReDim fdata(nkept), dirdata(nkept)
-            Array.Copy(nfilesnew, fdata, nkept)
+            Array.Copy(fdatanew, fdata, nkept)
             Array.Copy(dirdatanew, dirdata, nkept)
             nfiles = nkept
         Else

@@ -25,14 +25,14 @@ Partial Public Class Form1
                 Exit Sub
         End Select
         Dim s As Object = Chr(34)
-        Dim MyPath As Object
-        Dim i As New OpenFileDialog()
-        i.Filter = "Unreal Files (*.u*)|*.u*|All Files (*.*)|*.*"
-        i.Multiselect = True
-        Dim result As DialogResult = i.ShowDialog()
+        Dim cmdline As Object
+        Dim dlg As New OpenFileDialog()
+        dlg.Filter = "Unreal Files (*.u*)|*.u*|All Files (*.*)|*.*"
+        dlg.Multiselect = True
+        Dim result As DialogResult = dlg.ShowDialog()
         Dim iEncountered As Object
         If result = DialogResult.OK Then
-            Dim File As String() = i.FileNames
+            Dim files As String() = dlg.FileNames
             Dim y As Object
             Dim n As Object
             Dim lenz As Object
@@ -44,12 +44,12 @@ Partial Public Class Form1
             ProgressBar1.Minimum = 0
             ' Maximum is the last index, so Value = x reaches it on the final file. A single file
             ' gives a range of 0 to 0.
-            ProgressBar1.Maximum = UBound(File)
-            For x = 0 To UBound(File)
-                MyPath = "ucc compress "
-                compfile = File(x)
+            ProgressBar1.Maximum = UBound(files)
+            For x = 0 To UBound(files)
+                cmdline = "ucc compress "
+                compfile = files(x)
                 ' ucc writes its output beside the input, e.g. Map.unr becomes Map.unr.uz2.
-                ufile = File(x) & "." & tuz
+                ufile = files(x) & "." & tuz
                 destfile = comppath & "\" & Path.GetFileName(ufile)
                 Application.DoEvents()
                 rtupd(compfile, False, True)
@@ -58,7 +58,7 @@ Partial Public Class Form1
                 ChDir(uccpath)
                 ' Shell waits for ucc to exit (Wait=True), so the output file can be checked on
                 ' the next line. The quotes keep a path with spaces as one argument.
-                Shell(MyPath & s & compfile & s, AppWinStyle.Hide, True)
+                Shell(cmdline & s & compfile & s, AppWinStyle.Hide, True)
                 If System.IO.File.Exists(ufile) Then
                     rtupd("OK" & " | ", False, False)
                     ' iEncountered starts as Nothing, and Nothing + 1 gives 1 under late binding.
@@ -110,13 +110,13 @@ Partial Public Class Form1
     End Sub
 
     Private Sub mnuDecompress_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDecompress.Click
-        Dim MyPath As Object
+        Dim cmdline As Object
         Dim tuz As Object
         Dim x As Object
-        Dim n As Object
         Dim destfile As Object
+        Dim srcfile As Object
         Dim dufile As Object
-        Dim lenz As Object
+        Dim outfile As Object
         Dim ds As String
         Dim fext As String
         Select Case utversion
@@ -153,40 +153,40 @@ Partial Public Class Form1
         ProgressBar1.Minimum = 0
         ProgressBar1.Maximum = UBound(udfile)
         For x = 0 To UBound(udfile)
-            MyPath = "ucc decompress "
-            destfile = udfile(x)
+            cmdline = "ucc decompress "
+            srcfile = udfile(x)
             ' For utversion 1 the output is expected in uccpath under the input name minus ".uz".
             ' For other versions it is expected beside the input. For example, C:\in\Map.unr.uz
             ' gives uccpath\Map.unr.
             If utversion = 1 Then
                 dufile = Path.GetFileName(udfile(x))
                 ' Removing Len(tuz) + 1 characters drops the extension and its dot.
-                lenz = uccpath & "\" & VB.Left(dufile, Len(dufile) - Len(tuz) - 1)
+                outfile = uccpath & "\" & VB.Left(dufile, Len(dufile) - Len(tuz) - 1)
             Else
-                lenz = VB.Left(destfile, Len(destfile) - Len(tuz) - 1)
+                outfile = VB.Left(srcfile, Len(srcfile) - Len(tuz) - 1)
             End If
-            n = decomppath & "\" & Path.GetFileName(lenz)
+            destfile = decomppath & "\" & Path.GetFileName(outfile)
             System.Windows.Forms.Application.DoEvents()
-            rtupd(destfile, False, True)
+            rtupd(srcfile, False, True)
             rtupd("Decompressing....", False, False)
             ChDir(uccpath)
-            Shell(MyPath & ds & destfile & ds, AppWinStyle.Hide, True)
-            If File.Exists(lenz) Then
+            Shell(cmdline & ds & srcfile & ds, AppWinStyle.Hide, True)
+            If File.Exists(outfile) Then
                 rtupd("OK" & " | ", False, False)
                 iEncountered = (iEncountered + 1)
-                If Not lenz = n Then
+                If Not outfile = destfile Then
                     If copyfile = True Then
                         rtupd("Copying....", False, False)
-                        If File.Exists(n) Then Kill(n)
-                        File.Copy(lenz, n)
-                        File.Delete(lenz)
+                        If File.Exists(destfile) Then Kill(destfile)
+                        File.Copy(outfile, destfile)
+                        File.Delete(outfile)
                     Else
                         rtupd("Moving....", False, False)
-                        If File.Exists(n) Then Kill(n)
-                        File.Move(lenz, n)
+                        If File.Exists(destfile) Then Kill(destfile)
+                        File.Move(outfile, destfile)
                     End If
                 End If
-                If File.Exists(n) Then
+                If File.Exists(destfile) Then
                     rtupd("OK" & vbCrLf, False, True)
                 Else
                     rtupd("FAIL" & vbCrLf, False, True)
@@ -249,13 +249,13 @@ Partial Public Class Form1
         Kill(uccpath & "/" & "~templist.txt")
         On Error GoTo 0
         Dim tuz As String
-        Dim SF As Integer
+        Dim offset As Integer
         Select Case utversion
             Case 1
                 tuz = "uz"
-                ' SF is 1 for utversion 1 and 0 for the others; it is passed unchanged to the list
+                ' offset is 1 for utversion 1 and 0 for the others; it is passed unchanged to the list
                 ' routines.
-                SF = 1
+                offset = 1
             Case 2
                 tuz = "uz2"
             Case 3
@@ -278,51 +278,51 @@ Partial Public Class Form1
         rtupd("Getting file list from redirect server, please wait...", True, True)
         ' Every exit after this point calls enable_items.
         disable_items()
-        Dim filecount As Integer
-        Dim filelist() As String
-        Dim shit As Object
+        Dim errflag As Integer
+        Dim redirectlist() As String
+        Dim listing As Object
         Dim x As Object
-        Dim resultz As Integer
+        Dim tcount As Integer
         ' A qtype of 1, 2 or 3 calls get_http, get_ftp or get_local. Any other value re-enables
         ' the menu and exits.
         Select Case qtype
             Case 1
-                get_http(resultz, filelist, SF, tuz, filecount, "False")
+                get_http(tcount, redirectlist, offset, tuz, errflag, "False")
             Case 2
-                get_ftp(resultz, filelist, SF, tuz, filecount, "False")
+                get_ftp(tcount, redirectlist, offset, tuz, errflag, "False")
             Case 3
-                get_local(resultz, filelist, SF, tuz, filecount, "False")
+                get_local(tcount, redirectlist, offset, tuz, errflag, "False")
             Case Else
                 enable_items()
                 Exit Sub
         End Select
-        ' A nonzero filecount ends the listing here.
-        If filecount > 0 Then
+        ' A nonzero errflag ends the listing here.
+        If errflag > 0 Then
             enable_items()
             Exit Sub
         End If
-        ' resultz is the index of the last entry, so -1 means no files and the count is resultz +
+        ' tcount is the index of the last entry, so -1 means no files and the count is tcount +
         ' 1.
-        If resultz = -1 Then
+        If tcount = -1 Then
             rtupd("No files found on redirect", False, True)
             enable_items()
             Exit Sub
         End If
-        rtupd(resultz + 1 & " Files found on redirect server", False, True)
+        rtupd(tcount + 1 & " Files found on redirect server", False, True)
         rtupd("Preparing file listing, please wait...", False, True)
-        For x = 0 To resultz
-            shit = shit & filelist(x) & vbCrLf
+        For x = 0 To tcount
+            listing = listing & redirectlist(x) & vbCrLf
         Next
         ' No prints to the screen, Yes writes to fname, and Cancel has already returned.
         If msgb = MsgBoxResult.No Then
-            rtupd(shit, False, True)
+            rtupd(listing, False, True)
         Else
             If File.Exists(fname) Then
                 Kill(fname)
             End If
             ' File number 1 is fixed; PrintLine adds one more line break after the list.
             FileOpen(1, fname, OpenMode.Output)
-            PrintLine(1, shit)
+            PrintLine(1, listing)
             FileClose(1)
             rtupd("Saved file listing to " & fname, False, True)
         End If

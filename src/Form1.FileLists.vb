@@ -109,14 +109,13 @@ Partial Public Class Form1
         tcount = -1
 
         ReDim mdata(0)
-        ' This local rurl hides the shared one, so the shared redirect URL is not changed here.
-        Dim rurl, searchstr
-        rurl = Text2.Text
+        Dim folder, searchstr
+        folder = Text2.Text
         'strip the trailing backslash if it's there.
-        If Strings.Right(rurl, 1) = "\" Then
-            rurl = Strings.Left(rurl, Len(rurl) - 1)
+        If Strings.Right(folder, 1) = "\" Then
+            folder = Strings.Left(folder, Len(folder) - 1)
         End If
-        searchstr = rurl & "\*." & compext
+        searchstr = folder & "\*." & compext
         mdata(0) = Dir(searchstr)
         If mdata(0) <> "" Then
             tcount = 0
@@ -276,20 +275,20 @@ Partial Public Class Form1
         If File.Exists(uccpath & "\~templist.txt") Then Kill(uccpath & "\~templist.txt")
         rtupd("Searching for files not used on gameserver, but still present on redirect", False, True)
         Dim tdata As String
-        Dim fromclient As Integer
+        Dim offset As Integer
         Dim client_files() As String
         Dim cfile_count As String
         Dim cfile_dir() As String
         Dim error_flag As String
         Dim tcount As Integer
         Dim redirectlist() As String
-        Dim cache_answer As Integer
-        ' Version 1 uses .uz and passes fromclient = 1. Versions 2 to 4 use .uz2. Any other value
+        Dim redirect_error As Integer
+        ' Version 1 uses .uz and passes offset = 1. Versions 2 to 4 use .uz2. Any other value
         ' leaves before anything is disabled.
         Select Case utversion
             Case "1"
                 tdata = "uz"
-                fromclient = 1
+                offset = 1
             Case "2"
                 tdata = "uz2"
             Case "3"
@@ -305,18 +304,18 @@ Partial Public Class Form1
         disable_items()
         Select Case qtype
             Case 1
-                get_http(tcount, redirectlist, fromclient, tdata, cache_answer, "False")
+                get_http(tcount, redirectlist, offset, tdata, redirect_error, "False")
             Case 2
-                get_ftp(tcount, redirectlist, fromclient, tdata, cache_answer, "False")
+                get_ftp(tcount, redirectlist, offset, tdata, redirect_error, "False")
             Case 3
-                get_local(tcount, redirectlist, fromclient, tdata, cache_answer, "False")
+                get_local(tcount, redirectlist, offset, tdata, redirect_error, "False")
             Case Else
                 'This error should never appear
                 enable_items()
                 Exit Sub
         End Select
-        ' A positive cache_answer ends the run without a report.
-        If cache_answer > 0 Then
+        ' A positive redirect_error ends the run without a report.
+        If redirect_error > 0 Then
             enable_items()
             Exit Sub
         End If

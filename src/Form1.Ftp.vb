@@ -8,7 +8,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub mnuSanityCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuSanityCheck.Click
-        Dim flist, i, st, fnum, bcount
+        Dim flist, baseurl, st, fnum, bcount
         Dim rts
         Dim mdata()
         Dim ccs As Double, lcs As Double
@@ -34,8 +34,8 @@ Partial Public Class Form1
         Call disable_items()
         Call rtupd("Beginning compare of local file sizes to file sizes on redirect....", True, True)
 
-        i = rurl
-        If Microsoft.VisualBasic.Right(i, 1) = "/" Then i = Microsoft.VisualBasic.Left(i, Len(i) - 1)
+        baseurl = rurl
+        If Microsoft.VisualBasic.Right(baseurl, 1) = "/" Then baseurl = Microsoft.VisualBasic.Left(baseurl, Len(baseurl) - 1)
         If comppath = "" Then
             Call rtupd("No location specified for compressed files, check settings", True, True)
             Call enable_items()
@@ -73,7 +73,7 @@ Partial Public Class Form1
 
         For fnum = 0 To flist - 1
             lcs = FileLen(comppath & "\" & mdata(fnum))
-            hr = HttpWebRequest.Create(i & "/" & mdata(fnum))
+            hr = HttpWebRequest.Create(baseurl & "/" & mdata(fnum))
             hr.KeepAlive = False
             ' GetResponse throws on a 404 or a connection failure; Resume Next lets Err.Number
             ' report it so the loop counts the file as bad and moves on.
@@ -193,11 +193,11 @@ Partial Public Class Form1
 
         Dim allok
         Dim ftmp
-        Dim tacode
+        Dim quote
         allok = True
         ' Both paths in the PUT are wrapped in double quotes so names or folders with spaces stay
         ' one argument.
-        tacode = Chr(34)
+        quote = Chr(34)
 
         Call rtupd("Connecting to server...", False, False)
 
@@ -232,7 +232,7 @@ Partial Public Class Form1
                 ftmp = Int(ftmp / 1024) & " KB"
             End If
             Call rtupd("Uploading " & filelist(i) & " (" & ftmp & ")....", False, False)
-            Inet1.Execute(, "PUT " & tacode & comppath & "\" & filelist(i) & tacode & " " & tacode & filelist(i) & tacode)
+            Inet1.Execute(, "PUT " & quote & comppath & "\" & filelist(i) & quote & " " & quote & filelist(i) & quote)
             Do While Inet1.StillExecuting
                 System.Windows.Forms.Application.DoEvents()
             Loop

@@ -4,7 +4,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Public Sub get_http(ByRef tcount As Integer, ByRef mdata() As String, ByRef offset As Integer, ByRef compext As String, ByRef errflag As Integer, ByRef cacheans As Boolean)
-        Dim stats As Object, z As Object, indx As Object, chk As Object, chk2 As Object, frstr As Object, mtxt As Object
+        Dim escpos As Object, z As Object, indx As Object, chk As Object, chk2 As Object, frstr As Object, unknown As Object
         Dim y As Object
         Dim rslt As Object
         Dim tstream As StreamReader
@@ -43,7 +43,7 @@ Partial Public Class Form1
             Exit Sub
         End If
         rtupd("Got file list, parsing data.....", False, True)
-        stats = -1
+        escpos = -1
         ReDim mdata(0)
 Starthere:
         For z = 1 To Len(rslt) - 6
@@ -72,13 +72,13 @@ Startover:
                         mdata(tcount) = Microsoft.VisualBasic.Right(mdata(tcount), Len(mdata(tcount)) - y)
                         GoTo Startover
                     End If
-                    stats = 0
+                    escpos = 0
 Startover2:
                     ' Each search starts after the last decoded character, so a "%" that "%25" gave
                     ' is not decoded again.
-                    If InStr(stats + 1, mdata(tcount), "%", CompareMethod.Text) Then
-                        stats = InStr(stats + 1, mdata(tcount), "%", CompareMethod.Text)
-                        chk2 = Mid(mdata(tcount), stats, 3)
+                    If InStr(escpos + 1, mdata(tcount), "%", CompareMethod.Text) Then
+                        escpos = InStr(escpos + 1, mdata(tcount), "%", CompareMethod.Text)
+                        chk2 = Mid(mdata(tcount), escpos, 3)
                         Select Case LCase(chk2)
                             Case "%20"
                                 frstr = " "
@@ -108,15 +108,15 @@ Startover2:
                                 frstr = "+"
                             Case Else
                                 frstr = chk2
-                                mtxt = True
+                                unknown = True
                         End Select
                         fname = mdata(tcount)
-                        ' Keeps the text after the three-character escape: "a%20b" with stats 2
+                        ' Keeps the text after the three-character escape: "a%20b" with escpos 2
                         ' gives "a" & " " & "b"; an escape cut short at the end keeps nothing after it.
-                        mdata(tcount) = Microsoft.VisualBasic.Left(fname, stats - 1) & frstr & Mid(fname, stats + 3)
+                        mdata(tcount) = Microsoft.VisualBasic.Left(fname, escpos - 1) & frstr & Mid(fname, escpos + 3)
                         ' An unknown escape is left as is and decoding stops.
-                        If mtxt = False Then GoTo Startover2
-                        mtxt = False
+                        If unknown = False Then GoTo Startover2
+                        unknown = False
                     End If
                     tcount = tcount + 1
                     ' One empty slot is always kept past the last entry; the final decrement makes

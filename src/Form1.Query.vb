@@ -8,8 +8,8 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub command1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles command1.Click
 
-        Dim RFile() As String, lc As Integer, rcount As String, count2 As Integer, i, i2 As Object, RFileL(), FtoS() As String
-        Dim filesto() As String, files_ok, files_bad, exclude, found, cnt As Object, ie As String, geterr As Object, lc2 As Integer, vext As String, cac As Boolean
+        Dim RFile() As String, errflag As Integer, rcount As String, count2 As Integer, i, i2 As Object, RFileL(), FtoS() As String
+        Dim filesto() As String, files_local, files_bad, exclude, found, cnt As Object, errorflag As String, removed As Object, offset As Integer, vext As String, cac As Boolean
         Dim quo As String = """"
         rtstatus.Text = ""
 
@@ -20,8 +20,8 @@ Partial Public Class Form1
 
         'Define vieo name, version
         Select Case utversion
-            ' Only version 1 sets lc2 to 1; the other versions leave it at 0 for the get_* call.
-            Case 1 : vext = "uz" : lc2 = 1
+            ' Only version 1 sets offset to 1; the other versions leave it at 0 for the get_* call.
+            Case 1 : vext = "uz" : offset = 1
                 ' If elist_touse matches none of these labels, exclude stays empty.
                 If elist_touse = "Original Content" Then : exclude = apppath & "\elists\ut1.ini" : End If
                 If elist_touse = "Original & Bonus Pack Content" Then : exclude = apppath & "\elists\ut1&bonuses.ini" : End If
@@ -55,39 +55,39 @@ Partial Public Class Form1
         '/////////////////////////////////////////////////////////
         ' Local recursive file search
         If CheckBox1.Checked = True Then
-            filelist_recursive(RFileL, RFile, rcount, ie)
+            filelist_recursive(RFileL, RFile, rcount, errorflag)
         Else
-            filelist(RFileL, RFile, rcount, ie)
+            filelist(RFileL, RFile, rcount, errorflag)
         End If
 
-        ' The search routines report failure through ie as the string "True".
-        If ie = "True" Then enable_items() : Exit Sub
+        ' The search routines report failure through errorflag as the string "True".
+        If errorflag = "True" Then enable_items() : Exit Sub
 
 
         Select Case qtype
-            Case 1 : get_http(count2, filesto, lc2, vext, lc, cac)
-            Case 2 : get_ftp(count2, filesto, lc2, vext, lc, cac)
-            Case 3 : get_local(count2, filesto, lc2, vext, lc, cac)
+            Case 1 : get_http(count2, filesto, offset, vext, errflag, cac)
+            Case 2 : get_ftp(count2, filesto, offset, vext, errflag, cac)
+            Case 3 : get_local(count2, filesto, offset, vext, errflag, cac)
         End Select
 
-        ' A non-zero lc means reading the remote list failed.
-        If lc > 0 Then enable_items() : Exit Sub
+        ' A non-zero errflag means reading the remote list failed.
+        If errflag > 0 Then enable_items() : Exit Sub
 
         ' count2 is the last index of filesto, not the count, so one is added here.
         rtupd((count2 + 1) & " files found on redirect server", False, True)
 
         'Clean and validate the local file list.
-        clean(RFileL, geterr, rcount, RFile)
+        clean(RFileL, removed, rcount, RFile)
 
         ' Empty counts become 0 so that Int and the loop bounds below do not fail.
         If rcount = "" Then rcount = 0
-        If geterr = "" Then geterr = 0
+        If removed = "" Then removed = 0
 
         ' Total found locally, valid plus rejected.
-        files_ok = Int(rcount) + Int(geterr)
+        files_local = Int(rcount) + Int(removed)
 
 
-        rtupd("Found " & files_ok & " unreal files locally.  " & rcount & " are valid.", False, True)
+        rtupd("Found " & files_local & " unreal files locally.  " & rcount & " are valid.", False, True)
 
         rtupd("======================================================", False, True)
 
