@@ -378,32 +378,32 @@ jump2:
     Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
 
         Dim opendia As New OpenFileDialog
-        Dim tlfile As String
+        Dim lmfile As String
         rtupd("", True, False)
         opendia.Filter = "*.u*|*.u*"
         opendia.Multiselect = True
         If opendia.ShowDialog() = DialogResult.OK Then
 
-            For Each tlfile In opendia.FileNames
+            For Each lmfile In opendia.FileNames
 
-                Dim otlout As System.Diagnostics.Process
-                Dim tloi As System.Diagnostics.ProcessStartInfo
+                Dim umd5 As System.Diagnostics.Process
+                Dim umd5i As System.Diagnostics.ProcessStartInfo
                 Dim outst As System.IO.StreamReader
                 Dim uccout As String
-                otlout = New System.Diagnostics.Process
-                tloi = New System.Diagnostics.ProcessStartInfo(uccpath & "\ucc.exe", "mastermd5 -q """ & tlfile & """")
-                tloi.UseShellExecute = False
-                tloi.RedirectStandardOutput = True
-                otlout.StartInfo = tloi
-                otlout.StartInfo.CreateNoWindow = True
-                otlout.StartInfo.WorkingDirectory = uccpath
-                otlout.Start()
-                otlout.WaitForExit()
-                outst = otlout.StandardOutput()
+                umd5 = New System.Diagnostics.Process
+                umd5i = New System.Diagnostics.ProcessStartInfo(uccpath & "\ucc.exe", "mastermd5 -q """ & lmfile & """")
+                umd5i.UseShellExecute = False
+                umd5i.RedirectStandardOutput = True
+                umd5.StartInfo = umd5i
+                umd5.StartInfo.CreateNoWindow = True
+                umd5.StartInfo.WorkingDirectory = uccpath
+                umd5.Start()
+                umd5.WaitForExit()
+                outst = umd5.StandardOutput()
                 uccout = outst.ReadToEnd()
                 rtupd(uccout, False, True)
                 System.Console.WriteLine(uccout)
-                otlout.Close()
+                umd5.Close()
             Next
         End If
     End Sub

@@ -22,11 +22,11 @@ Partial Public Class frmCache
         Form1.chierarchy = CheckBox2.Checked
         Form1.cdelete = CheckBox1.Checked
         Dim uext
-        Dim ut2pkg
+        Dim ut1pkg
         Select Case Form1.utversion
             Case 1
                 uext = ".uxx"
-                ut2pkg = True
+                ut1pkg = True
             Case 2
                 uext = ".uxx"
             Case 3
@@ -62,13 +62,13 @@ Partial Public Class frmCache
             If Not Directory.Exists(curcacf & "\System") Then
                 Directory.CreateDirectory(curcacf & "\System")
             End If
-            If ut2pkg = True Then
+            If ut1pkg = True Then
                 If Not Directory.Exists(curcacf & "\Music") Then
                     Directory.CreateDirectory(curcacf & "\Music")
                 End If
             End If
         End If
-        Dim isearch, pname, tcacf, ncacf1, ncacf2, ncacf3, ncount, rname
+        Dim isearch, pname, skipped, srcfile, destfile, converted, ncount, rname
         Dim snamecac() As String
         ' The whole of cache.ini is read into memory and closed first, so it can be deleted below
         ' before any file is copied.
@@ -88,15 +88,15 @@ Partial Public Class frmCache
         End If
         ProgressBar1.Minimum = 1
         ProgressBar1.Maximum = ncount - 1
-        ncacf3 = 0
-        tcacf = 0
+        converted = 0
+        skipped = 0
         ' The loop starts at index 1, so the first line of cache.ini is never treated as an entry.
         For isearch = 1 To ncount - 1
             rname = ""
             ' Each entry has the form key=name, split at the first "=". For "ABC=Foo.utx", pname
             ' is 4, the source is cfolder\ABC plus uext, and the target name is Foo.utx.
             pname = InStr(snamecac(isearch), "=", CompareMethod.Text)
-            ncacf1 = Form1.cfolder & "\" & Strings.Left(snamecac(isearch), (pname - 1)) & uext
+            srcfile = Form1.cfolder & "\" & Strings.Left(snamecac(isearch), (pname - 1)) & uext
             ' The type is taken from the end of the whole line, which is the real name. A later
             ' match replaces an earlier one, and no match leaves the file in the root folder.
             If CheckBox2.Checked = True Then
@@ -122,46 +122,46 @@ Partial Public Class frmCache
                     rname = "\Animations"
                 End If
                 ' Only UT1's run makes the Music folder.
-                If ut2pkg = True And Strings.Right(snamecac(isearch), 4) = ".umx" Then
+                If ut1pkg = True And Strings.Right(snamecac(isearch), 4) = ".umx" Then
                     rname = "\Music"
                 End If
             End If
-            ncacf2 = TextBox1.Text & rname & "\" & Strings.Right(snamecac(isearch), (Len(snamecac(isearch)) - pname))
+            destfile = TextBox1.Text & rname & "\" & Strings.Right(snamecac(isearch), (Len(snamecac(isearch)) - pname))
             ' A missing cache file only counts as skipped and does not stop the run.
-            If Not File.Exists(ncacf1) Then
-                tcacf = tcacf + 1
+            If Not File.Exists(srcfile) Then
+                skipped = skipped + 1
                 GoTo jump1
             End If
             ' Without overwrite, an existing target counts as skipped, but with delete on the
             ' cached copy is still removed.
             If CheckBox3.Checked = False Then
-                If File.Exists(ncacf2) = True Then
-                    tcacf = tcacf + 1
+                If File.Exists(destfile) = True Then
+                    skipped = skipped + 1
                     If CheckBox1.Checked = True Then
-                        Kill(ncacf1)
+                        Kill(srcfile)
                     End If
                     GoTo jump1
                 End If
             Else
-                If File.Exists(ncacf2) = True Then
-                    Kill(ncacf2)
+                If File.Exists(destfile) = True Then
+                    Kill(destfile)
                 End If
             End If
             ' The file is copied and then deleted, so the cached copy goes only after the copy
             ' succeeds.
             If CheckBox1.Checked = True Then
-                File.Copy(ncacf1, ncacf2)
-                Kill(ncacf1)
+                File.Copy(srcfile, destfile)
+                Kill(srcfile)
             Else
-                File.Copy(ncacf1, ncacf2)
+                File.Copy(srcfile, destfile)
             End If
-            ncacf3 = ncacf3 + 1
+            converted = converted + 1
 jump1:
             ProgressBar1.Value = isearch
         Next
         ProgressBar1.Value = 1
         Dim msg1
-        msg1 = "Done." & vbCrLf & (ncount - 1) & " item(s) were found in cache.ini." & vbCrLf & ncacf3 & " files were converted" & vbCrLf & tcacf & " files were skipped."
+        msg1 = "Done." & vbCrLf & (ncount - 1) & " item(s) were found in cache.ini." & vbCrLf & converted & " files were converted" & vbCrLf & skipped & " files were skipped."
         MsgBox(msg1)
     End Sub
 
